@@ -254,6 +254,11 @@ Public Class frmMain
                 ' if the type of response is the binary, we have to connect the ByteStream because the binary data can't be connected as a string.
                 If Me.cmbCCommandType.Text.Substring(0, 2) = "C0" Then
                     ' Only C0 replies are gathered here, so with C1 no file is offered.
+                    ' A C0 reply whose size field is not a number holds no command.
+                    If res.printerCommand Is Nothing Then
+                        MsgBox(res.printerCommandText, MsgBoxStyle.Exclamation, "レスポンス受信エラー")
+                        Return
+                    End If
                     cmdSize = cmdBuffur.Length
                     ' cmdSize holds the old length and is the copy target. A 100-byte buffer plus
                     ' 40 new bytes gives upper bound 139, and the copy starts at index 100.
@@ -325,6 +330,7 @@ Public Class frmMain
             sClient.Connect(SERVER_IP, CInt(SERVER_PORT))
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "サーバ接続エラー")
+            sClient.Close()
             Return liantRes
         End Try
 
@@ -338,6 +344,7 @@ Public Class frmMain
             ns.Flush()
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "リクエスト送信エラー")
+            sClient.Close()
             Return liantRes
         End Try
 
@@ -351,12 +358,11 @@ Public Class frmMain
         ' reads.
         ReDim resBytes(256)
         ' A read that waits longer than 3000 ms throws. It is caught below and returns with
-        ' commandType still "".
+        ' commandType "".
         sClient.ReceiveTimeout = 3000
 
         Try
-            ' Reading stops as soon as no bytes are queued, so a reply still in transit can be cut
-            ' short.
+            ' Reading goes on while bytes are queued or the ETX has not come yet.
             Do
                 ' レスポンスの取得
                 lengs = ns.Read(resBytes, 0, resBytes.Length)
@@ -373,7 +379,7 @@ Public Class frmMain
 
                 ' 受信データが残っているか調べる
                 ' check if received data remains.
-            Loop While ns.DataAvailable
+            Loop While ns.DataAvailable OrElse Array.IndexOf(ms.ToArray(), CByte(3)) < 0
 
             ' 受信したデータを文字列に変換
             ' changing this stream to a string
@@ -407,6 +413,12 @@ Public Class frmMain
                     ' VB ReDim takes an upper bound, so a size of 40 gives indexes 0 to 39, and a
                     ' size of 0 gives an empty array.
                     ReDim liantRes.printerCommand(CInt(liantRes.printerCommandText) - 1)
+                    ' The binary part may come after the header, so reading goes on until all of
+                    ' it is here or the server closes.
+                    Do While lengs > 0 AndAlso ms.Length < resText.Length + 2 + CInt(liantRes.printerCommandText)
+                        lengs = ns.Read(resBytes, 0, resBytes.Length)
+                        ms.Write(resBytes, 0, lengs)
+                    Loop
                     ' The binary part starts right after the ETX: one byte of STX, the header,
                     ' then one byte of ETX, so the offset is header length + 2 (a 30-character
                     ' header puts the data at byte 32). This holds only while every header
@@ -420,7 +432,12 @@ Public Class frmMain
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "レスポンス受信エラー")
 
             ' 発行処理結果(コマンド取得エラー)
+            ' Fields stored before the failure are not a reply, so commandType goes back to "".
+            liantRes.commandType = ""
             Return liantRes
+        Finally
+            ' Closing the client also closes its stream.
+            sClient.Close()
         End Try
     End Function
 End Class

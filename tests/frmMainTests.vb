@@ -22,14 +22,29 @@ Public Class frmMainTests
         File.Delete(savePath)
     End Sub
 
-    Sub StartServer()
-        listener = New TcpListener(IPAddress.Loopback, 1024)
-        listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
-        listener.Start()
+    ' Serves the stand-in or, where replies are given, each connection the next reply in its
+    ' pieces, which "|" separates and 200 ms pass before.
+    Sub StartServer(ByVal ParamArray replies As String())
+        If listener IsNot Nothing Then listener.Stop()
+        Dim server As New TcpListener(IPAddress.Loopback, 1024)
+        listener = server
+        server.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+        server.Start()
         Dim serving As New Threading.Thread(
             Sub()
                 Try
-                    LabelPrintServer.LabelPrintServer.Serve(listener)
+                    If replies.Length = 0 Then LabelPrintServer.LabelPrintServer.Serve(server)
+                    For Each reply As String In replies
+                        Using client As TcpClient = server.AcceptTcpClient(), ns As NetworkStream = client.GetStream()
+                            ns.Read(New Byte(1023) {}, 0, 1024)
+                            For Each piece As String In reply.Split("|"c)
+                                Threading.Thread.Sleep(200)
+                                Dim bytes As Byte() = Text.Encoding.UTF8.GetBytes(piece)
+                                ns.Write(bytes, 0, bytes.Length)
+                            Next
+                        End Using
+                    Next
+                    server.Stop()
                 Catch ex As Exception
                     ' the listener was stopped
                 End Try
@@ -98,6 +113,8 @@ Public Class frmMainTests
         Dim id As String = r(0).Split(Chr(9))(2)
         Assert.Equal({"GS" & vbTab & "6" & vbTab & id & vbTab & "1", "GS" & vbTab & "0" & vbTab & id & vbTab & "1"}, r.Skip(1))
         Assert.EndsWith(": 発行完了", messages.Single())
+        ' No connection to the server is left open once the job is done.
+        Assert.DoesNotContain(File.ReadAllLines("/proc/net/tcp"), Function(l) l.Contains(":0400 08 "))
     End Sub
 
     <Fact>
@@ -111,6 +128,12 @@ Public Class frmMainTests
         File.Delete(csv)
         Assert.True(saveOffered)
         Assert.Matches("(?s)^LAYOUT sample1\.mllayx\r\n.*A1.*B1.*PRINT\r\nLAYOUT .*A2.*B2.*PRINT\r\n$", File.ReadAllText(savePath))
+        ' A reply that arrives in pieces is read whole.
+        File.Delete(savePath)
+        StartServer(Chr(2) & "MC" & vbTab & "0" & vbTab & "J1" & vbTab & "1" & Chr(3),
+                    Chr(2) & "GC" & vbTab & "0" & vbTab & "J1" & vbTab & "1" & vbTab & "3|" & Chr(3) & "AB|C")
+        Click(form.btnCliantPrint)
+        Assert.Equal("ABC", File.ReadAllText(savePath))
         Assert.Empty(messages)
     End Sub
 
@@ -137,9 +160,18 @@ Public Class frmMainTests
         listener.Stop()
         Click(form.btnServerPrint)
         Assert.Empty(Replies())
+        ' A reply with a field that can't be read, and a C0 command without its byte count.
+        StartServer(Chr(2) & "OP" & vbTab & "0" & vbTab & "J1" & vbTab & "x" & Chr(3))
+        Click(form.btnServerPrint)
+        StartServer(Chr(2) & "MC" & vbTab & "0" & vbTab & "J1" & vbTab & "1" & Chr(3),
+                    Chr(2) & "GC" & vbTab & "0" & vbTab & "J1" & vbTab & "1" & vbTab & "x" & Chr(3))
+        Click(form.btnCliantPrint)
+        Assert.False(saveOffered)
         Assert.Collection(messages,
                           Sub(m) Assert.Matches("^.*: 発行処理エラー\(Output\)\r\n[1-9]\d*$", m),
                           Sub(m) Assert.Matches("^.*: 発行処理エラー\(MakeCommand\)\r\n[1-9]\d*$", m),
-                          Sub(m) Assert.StartsWith("サーバ接続エラー: ", m))
+                          Sub(m) Assert.StartsWith("サーバ接続エラー: ", m),
+                          Sub(m) Assert.StartsWith("レスポンス受信エラー: ", m),
+                          Sub(m) Assert.StartsWith("レスポンス受信エラー: ", m))
     End Sub
 End Class
