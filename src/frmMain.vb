@@ -36,7 +36,7 @@ Public Class frmMain
     End Structure
 
     ' フォームロードイベント
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' サーバ発行セット
         Me.txtSLayoutFile.Text = "sample1.mllayx"
@@ -55,7 +55,7 @@ Public Class frmMain
     End Sub
 
     ' データ種類選択変更イベント
-    Private Sub cmbDataType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSType.SelectedIndexChanged
+    Private Sub cmbSType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSType.SelectedIndexChanged
 
         ' The same index is sent as the data type field in the OP request.
         Select Case Me.cmbSType.SelectedIndex
@@ -67,7 +67,7 @@ Public Class frmMain
     End Sub
 
     ' サーバ発行処理実行
-    Private Sub btnPrintOut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnServerPrint.Click
+    Private Sub btnServerPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnServerPrint.Click
 
         ' The buttons stay disabled because TCPCliant calls DoEvents, which could otherwise run a
         ' second click inside this one.
