@@ -27,7 +27,7 @@ Public Class frmMain
         Dim commandType As String               ' コマンド種類
         Dim responseCode As Integer             ' レスポンスコード
         Dim idNumber As String                  ' IDナンバー
-        Dim recodeNumber As Integer             ' レコード番号
+        Dim recordNumber As Integer             ' レコード番号
         Dim printerCommandText As String        ' プリンタコマンドサイズ(Text)
         ''' <summary>
         ''' This is set only for GC replies whose size field is numeric.
@@ -118,7 +118,7 @@ Public Class frmMain
                 ' ステータス取得リクエスト実行
                 sendText = Chr(2) & "GS" & Chr(9) _
                 & res.idNumber & Chr(9) _
-                & CStr(res.recodeNumber) & Chr(3)
+                & CStr(res.recordNumber) & Chr(3)
 
                 ' The job is polled with the id and record number from the OP reply until code 0.
                 ' Codes 6 and 60 mean the job is still running.
@@ -202,18 +202,18 @@ Public Class frmMain
 
             ' プリンタコマンド用の配列
             ' making an array for printer command
-            Dim cmdBuffur() As Byte
+            Dim cmdBuffer() As Byte
             Dim cmdSize As Integer
 
             ' Upper bound -1 makes a zero-length array, so Length is 0 on the first append and an
             ' empty file can still be written.
-            ReDim cmdBuffur(-1)
+            ReDim cmdBuffer(-1)
 
 
             ' The upper bound is read once, from the MC reply. After the first pass, res holds the
             ' last GC reply, so later requests send the id taken from that reply. With 0 records,
             ' nothing is fetched.
-            For i As Integer = 1 To res.recodeNumber
+            For i As Integer = 1 To res.recordNumber
 
                 ' 取得リクエスト送信
                 ' making a request to send such as:
@@ -259,11 +259,11 @@ Public Class frmMain
                         MsgBox(res.printerCommandText, MsgBoxStyle.Exclamation, "レスポンス受信エラー")
                         Return
                     End If
-                    cmdSize = cmdBuffur.Length
+                    cmdSize = cmdBuffer.Length
                     ' cmdSize holds the old length and is the copy target. A 100-byte buffer plus
                     ' 40 new bytes gives upper bound 139, and the copy starts at index 100.
-                    ReDim Preserve cmdBuffur(cmdBuffur.Length + res.printerCommand.Length - 1)
-                    Array.Copy(res.printerCommand, 0, cmdBuffur, cmdSize, res.printerCommand.Length)
+                    ReDim Preserve cmdBuffer(cmdBuffer.Length + res.printerCommand.Length - 1)
+                    Array.Copy(res.printerCommand, 0, cmdBuffer, cmdSize, res.printerCommand.Length)
                 End If
             Next
 
@@ -290,7 +290,7 @@ Public Class frmMain
                 If saveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                     ' 書き込む文字列ファイル出力
                     ' file output 
-                    System.IO.File.WriteAllBytes(saveFile.FileName, cmdBuffur)
+                    System.IO.File.WriteAllBytes(saveFile.FileName, cmdBuffer)
                 End If
             End If
 
@@ -313,15 +313,15 @@ Public Class frmMain
         Dim resBytes As Byte()
         Dim resText As String = Nothing
         Dim resItems As String()
-        Dim lengs As Integer
+        Dim readLength As Integer
 
         ' コマンド種類セット
         ' setting a command type to define echoing response
-        Dim liantRes As New ResponseData
+        Dim cliantRes As New ResponseData
 
         Dim sClient As New System.Net.Sockets.TcpClient()
         ' An empty commandType is the only failure signal the callers check.
-        liantRes.commandType = ""
+        cliantRes.commandType = ""
 
         ' サーバ接続
         ' connecting a socket
@@ -331,7 +331,7 @@ Public Class frmMain
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "サーバ接続エラー")
             sClient.Close()
-            Return liantRes
+            Return cliantRes
         End Try
 
         ' リクエスト発行
@@ -345,7 +345,7 @@ Public Class frmMain
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "リクエスト送信エラー")
             sClient.Close()
-            Return liantRes
+            Return cliantRes
         End Try
 
         ' フォームをDoEvents（アプリケーションの間隙）
@@ -365,17 +365,17 @@ Public Class frmMain
             ' Reading goes on while bytes are queued or the ETX has not come yet.
             Do
                 ' レスポンスの取得
-                lengs = ns.Read(resBytes, 0, resBytes.Length)
+                readLength = ns.Read(resBytes, 0, resBytes.Length)
 
                 ' レスポンスが受信できていない場合
-                If lengs = 0 Then
+                If readLength = 0 Then
                     MsgBox("サーバから切断されました。", MsgBoxStyle.Exclamation, "サーバ接続エラー")
-                    Return liantRes
+                    Return cliantRes
                 End If
 
                 ' Bytesをストリームに書き込む
                 ' memo the byte stream on a memory stream
-                ms.Write(resBytes, 0, lengs)
+                ms.Write(resBytes, 0, readLength)
 
                 ' 受信データが残っているか調べる
                 ' check if received data remains.
@@ -396,45 +396,45 @@ Public Class frmMain
 
             ' 発行処理結果に設定
             ' setting property echoing result
-            liantRes.commandType = resItems(0)                      ' コマンド種類
+            cliantRes.commandType = resItems(0)                     ' コマンド種類
             ' The reply fields are command, code, id and record number. CInt throws on a
             ' non-numeric field, which goes to the catch below.
-            liantRes.responseCode = CInt(resItems(1))               ' レスポンスコード
-            liantRes.idNumber = resItems(2)                         ' ＩＤナンバー
-            liantRes.recodeNumber = CInt(resItems(3))               ' レコード番号
+            cliantRes.responseCode = CInt(resItems(1))              ' レスポンスコード
+            cliantRes.idNumber = resItems(2)                        ' ＩＤナンバー
+            cliantRes.recordNumber = CInt(resItems(3))              ' レコード番号
 
             ' ステータス取得レコード結果の場合はコマンド取得
             ' setting the binary command stream if the response is the GC request
-            If liantRes.commandType = "GC" Then
+            If cliantRes.commandType = "GC" Then
                 ' For GC the fifth field is the byte count of the binary data that follows the
                 ' ETX.
-                liantRes.printerCommandText = resItems(4)           ' コマンドサイズText
-                If IsNumeric(liantRes.printerCommandText) Then
+                cliantRes.printerCommandText = resItems(4)          ' コマンドサイズText
+                If IsNumeric(cliantRes.printerCommandText) Then
                     ' VB ReDim takes an upper bound, so a size of 40 gives indexes 0 to 39, and a
                     ' size of 0 gives an empty array.
-                    ReDim liantRes.printerCommand(CInt(liantRes.printerCommandText) - 1)
+                    ReDim cliantRes.printerCommand(CInt(cliantRes.printerCommandText) - 1)
                     ' The binary part may come after the header, so reading goes on until all of
                     ' it is here or the server closes.
-                    Do While lengs > 0 AndAlso ms.Length < resText.Length + 2 + CInt(liantRes.printerCommandText)
-                        lengs = ns.Read(resBytes, 0, resBytes.Length)
-                        ms.Write(resBytes, 0, lengs)
+                    Do While readLength > 0 AndAlso ms.Length < resText.Length + 2 + CInt(cliantRes.printerCommandText)
+                        readLength = ns.Read(resBytes, 0, resBytes.Length)
+                        ms.Write(resBytes, 0, readLength)
                     Loop
                     ' The binary part starts right after the ETX: one byte of STX, the header,
                     ' then one byte of ETX, so the offset is header length + 2 (a 30-character
                     ' header puts the data at byte 32). This holds only while every header
                     ' character is one byte in UTF-8.
-                    Array.Copy(ms.ToArray, resText.Length + 2, liantRes.printerCommand, 0, CInt(liantRes.printerCommandText))
+                    Array.Copy(ms.ToArray, resText.Length + 2, cliantRes.printerCommand, 0, CInt(cliantRes.printerCommandText))
                 End If
             End If
 
-            Return liantRes
+            Return cliantRes
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "レスポンス受信エラー")
 
             ' 発行処理結果(コマンド取得エラー)
             ' Fields stored before the failure are not a reply, so commandType goes back to "".
-            liantRes.commandType = ""
-            Return liantRes
+            cliantRes.commandType = ""
+            Return cliantRes
         Finally
             ' Closing the client also closes its stream.
             sClient.Close()
