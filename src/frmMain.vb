@@ -13,7 +13,7 @@ Public Class frmMain
     ''' サーバーのポート番号
     ''' </summary>
     ''' <remarks></remarks>
-    Const SERVER_PORT As String = "1024"
+    Const SERVER_PORT As Integer = 1024
 
     ''' <summary>
     ''' The same encoding builds requests and decodes replies.
@@ -219,7 +219,7 @@ Public Class frmMain
                 ' making a request to send such as:
                 ' \u0002GC\t1878_20111011093644_0\t1\u0003
                 sendText = Chr(2) & "GC" & Chr(9) _
-                & res.idNumber.ToString & Chr(9) _
+                & res.idNumber & Chr(9) _
                 & i.ToString & Chr(3)
 
                 ' Each record is polled until code 0. Codes 6 and 60 resend the same request; any
@@ -326,8 +326,7 @@ Public Class frmMain
         ' サーバ接続
         ' connecting a socket
         Try
-            ' The port is kept as a string and converted here.
-            sClient.Connect(SERVER_IP, CInt(SERVER_PORT))
+            sClient.Connect(SERVER_IP, SERVER_PORT)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "サーバ接続エラー")
             sClient.Close()
